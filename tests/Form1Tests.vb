@@ -25,7 +25,7 @@ Public Class Form1Tests
             hull &= $"({list(k).Ver1.X}, {list(k).Ver1.Y}) "
         Next
         AssertOneSide(ver, list(listn - 1).Ver2, list(0).Ver1)
-        Return hull
+        Return hull & $"({list(listn - 1).Ver2.X}, {list(listn - 1).Ver2.Y})"
     End Function
 
     Private Shared Sub AssertOneSide(ByVal ver As Array, ByVal a As Object, ByVal b As Object)
