@@ -132,6 +132,7 @@ pp3:
             Mygraph.DrawLine(Pens.Red, list(i).ver1.x, list(i).ver1.y, list(i).ver2.x, list(i).ver2.y)
         Next
         Mygraph.DrawLine(Pens.Red, list(0).ver1.x, list(0).ver1.y, list(listn - 1).ver2.x, list(listn - 1).ver2.y)
+        Mygraph.Dispose()
 
     End Sub
 
@@ -145,6 +146,8 @@ pp3:
             Mygraph.DrawLine(Pens.Red, ver(i).X, ver(i).Y, ver(i).X + 1, ver(i).Y + 1)
             f1 = New Font("宋体", 8, FontStyle.Regular, GraphicsUnit.Point)
             Mygraph.DrawString(i.ToString(), f1, Brushes.Red, ver(i).X - 3, ver(i).Y)
+            f1.Dispose()
         Next
+        Mygraph.Dispose()
     End Sub
 End Class
