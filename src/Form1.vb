@@ -25,7 +25,7 @@ Public Class Form1
 
     Dim H As Long, W As Long
     ''' <summary>
-    ''' i and j are shared fields. isside runs inside sc's loop over i, so it must loop on j.
+    ''' i and j are shared fields. IsHullEdge runs inside WrapHull's loop over i, so it must loop on j.
     ''' </summary>
     Dim i As Long, j As Long
     Dim outside As Long, inside As Long
@@ -33,9 +33,9 @@ Public Class Form1
         Randomize()
         H = PictureBox1.Height
         W = PictureBox1.Width
-        ini()
+        ScatterPoints()
     End Sub
-    Sub ini()
+    Sub ScatterPoints()
         For i = 0 To numl Step 1
 
             ' This keeps a 100-pixel margin. With W = 535, X lies in [100, 435).
@@ -48,7 +48,7 @@ Public Class Form1
     ''' whose edge from the current point leaves all other points on one side. It ends when none
     ''' does.
     ''' </summary>
-    Sub sc()
+    Sub WrapHull()
         listn = 0
         Dim b As Long, l As Double
         Dim new1 As Long
@@ -64,14 +64,14 @@ Public Class Form1
 
             For i = 0 To numl
                 If ver(i).use Then Continue For
-                col(new1, i)
-                If isside(new1, i) Then new1 = i : listn = listn + 1 : list(listn - 1) = li : ver(i).use = True : GoTo pp3
+                MakeLine(new1, i)
+                If IsHullEdge(new1, i) Then new1 = i : listn = listn + 1 : list(listn - 1) = li : ver(i).use = True : GoTo pp3
             Next i
             Exit Do
 pp3:
         Loop
     End Sub
-    Sub col(ByVal v1 As Long, ByVal v2 As Long)
+    Sub MakeLine(ByVal v1 As Long, ByVal v2 As Long)
         li.ver1 = ver(v1)
         li.ver2 = ver(v2)
         If li.ver2.x - li.ver1.x = 0 Then
@@ -92,7 +92,7 @@ pp3:
         li.d = VectorDot(li.ver1, li.n)
     End Sub
 
-    Function isside(ByVal v As Long, ByVal t As Long) As Boolean
+    Function IsHullEdge(ByVal v As Long, ByVal t As Long) As Boolean
         outside = 0 : inside = 0
         For j = 0 To numl
             If (j <> t) And (j <> v) Then
@@ -119,11 +119,11 @@ pp3:
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        ' sc skips used points, so the flags must be cleared before each run.
+        ' WrapHull skips used points, so the flags must be cleared before each run.
         For i = 0 To numl
             ver(i).use = False
         Next
-        sc()
+        WrapHull()
         Dim Mygraph As Graphics
         Mygraph = Graphics.FromHwnd(PictureBox1.Handle)
         Mygraph.Clear(Nothing)
@@ -137,7 +137,7 @@ pp3:
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        ini()
+        ScatterPoints()
         Dim Mygraph As Graphics
         Mygraph = Graphics.FromHwnd(PictureBox1.Handle)
         Mygraph.Clear(Nothing)
