@@ -50,25 +50,25 @@ Public Class Form1
     ''' </summary>
     Sub WrapHull()
         listn = 0
-        Dim b As Long, l As Double
-        Dim new1 As Long
+        Dim start As Long, maxX As Double
+        Dim current As Long
         For i = 0 To numl
-            ' l starts at 0 and every X is at least 100, so some point is always chosen.
-            If ver(i).x > l Then l = ver(i).x : b = i
+            ' maxX starts at 0 and every X is at least 100, so some point is always chosen.
+            If ver(i).x > maxX Then maxX = ver(i).x : start = i
         Next
         ' The start is marked used so the walk never returns to it. Button1 draws the closing
         ' edge.
-        ver(b).use = True
-        new1 = b
+        ver(start).use = True
+        current = start
         Do
 
             For i = 0 To numl
                 If ver(i).use Then Continue For
-                MakeLine(new1, i)
-                If IsHullEdge(new1, i) Then new1 = i : listn = listn + 1 : list(listn - 1) = li : ver(i).use = True : GoTo pp3
+                MakeLine(current, i)
+                If IsHullEdge(current, i) Then current = i : listn = listn + 1 : list(listn - 1) = li : ver(i).use = True : GoTo NextEdge
             Next i
             Exit Do
-pp3:
+NextEdge:
         Loop
     End Sub
     Sub MakeLine(ByVal v1 As Long, ByVal v2 As Long)
