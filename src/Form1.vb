@@ -1,6 +1,6 @@
 Public Class Form1
 
-    Const numl As Short = 60
+    Const lastIndex As Short = 60
     Private Structure Vector
         Dim X As Single ' 水平轴
         Dim Y As Single ' 垂直轴
@@ -18,9 +18,9 @@ Public Class Form1
         Dim Ver1 As Vector, Ver2 As Vector
     End Structure
 
-    Dim ver(numl) As Vector
+    Dim ver(lastIndex) As Vector
     Dim li As xline
-    Dim list(numl) As xline
+    Dim list(lastIndex) As xline
     Dim listn As Long
 
     Dim H As Long, W As Long
@@ -36,7 +36,7 @@ Public Class Form1
         ScatterPoints()
     End Sub
     Sub ScatterPoints()
-        For i = 0 To numl Step 1
+        For i = 0 To lastIndex
 
             ' This keeps a 100-pixel margin. With W = 535, X lies in [100, 435).
             ver(i).X = Rnd() * (W - 200) + 100
@@ -52,7 +52,7 @@ Public Class Form1
         listn = 0
         Dim start As Long, maxX As Double
         Dim current As Long
-        For i = 0 To numl
+        For i = 0 To lastIndex
             ' maxX starts at 0 and every X is at least 100, so some point is always chosen.
             If ver(i).x > maxX Then maxX = ver(i).x : start = i
         Next
@@ -62,7 +62,7 @@ Public Class Form1
         current = start
         Do
 
-            For i = 0 To numl
+            For i = 0 To lastIndex
                 If ver(i).use Then Continue For
                 MakeLine(current, i)
                 If IsHullEdge(current, i) Then current = i : listn = listn + 1 : list(listn - 1) = li : ver(i).use = True : GoTo NextEdge
@@ -94,7 +94,7 @@ NextEdge:
 
     Function IsHullEdge(ByVal v As Long, ByVal t As Long) As Boolean
         outside = 0 : inside = 0
-        For j = 0 To numl
+        For j = 0 To lastIndex
             If (j <> t) And (j <> v) Then
                 ' Points lying on the line count as inside.
                 If VectorDot(ver(j), li.n) >= li.d Then
@@ -120,7 +120,7 @@ NextEdge:
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' WrapHull skips used points, so the flags must be cleared before each run.
-        For i = 0 To numl
+        For i = 0 To lastIndex
             ver(i).use = False
         Next
         WrapHull()
@@ -142,7 +142,7 @@ NextEdge:
         Mygraph = Graphics.FromHwnd(PictureBox1.Handle)
         Mygraph.Clear(Nothing)
         Dim f1 As Font
-        For i = 0 To numl
+        For i = 0 To lastIndex
             Mygraph.DrawLine(Pens.Red, ver(i).X, ver(i).Y, ver(i).X + 1, ver(i).Y + 1)
             f1 = New Font("宋体", 8, FontStyle.Regular, GraphicsUnit.Point)
             Mygraph.DrawString(i.ToString(), f1, Brushes.Red, ver(i).X - 3, ver(i).Y)
