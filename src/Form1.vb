@@ -7,7 +7,7 @@ Public Class Form1
         Dim use As Boolean
     End Structure
 
-    Private Structure xline
+    Private Structure Line
         '直线在图象坐标系里面的方向倒数1/k   (因为不可能出现k=-0还有K=0的情况，所以不va0、v-0的判断)
         Dim k As Single
         '直线的法线单位向量
@@ -19,8 +19,8 @@ Public Class Form1
     End Structure
 
     Dim ver(lastIndex) As Vector
-    Dim li As xline
-    Dim list(lastIndex) As xline
+    Dim li As Line
+    Dim list(lastIndex) As Line
     Dim listn As Long
 
     Dim H As Long, W As Long
