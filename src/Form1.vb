@@ -83,8 +83,8 @@ NextEdge:
         Else
             li.k = (li.ver2.y - li.ver1.y) / (li.ver2.x - li.ver1.x)
 
-            li.n.x = 1.0# * Math.Cos(Math.Atan(-1 / li.k))
-            li.n.y = 1.0# * Math.Sin(Math.Atan(-1 / li.k))
+            li.n.x = Math.Cos(Math.Atan(-1 / li.k))
+            li.n.y = Math.Sin(Math.Atan(-1 / li.k))
 
 
         End If
